@@ -38,7 +38,7 @@ Partial Public Class frmBraviTor
                     If _XMLHeaderNode Is Nothing Then
                         If cbxModels.SelectedIndex > -1 Then AddLogText("Cannot find duration_header node within the header file: " & cbxModels.CheckedItems(0) & ".xml", LogLabel.LabelError, False, False, False, False)
                     Else
-                        Dim results As Boolean = IsContinuous()
+                        IsContinuous()
                     End If
                 Else
                     If cbxModels.SelectedIndex > -1 Then AddLogText("Header file is empty: " & cbxModels.CheckedItems(0) & ".xml", LogLabel.LabelError, False, False, False, False)
@@ -81,8 +81,8 @@ Partial Public Class frmBraviTor
     Private Sub TC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TC.SelectedIndexChanged
         Try
             If TC.SelectedIndex = 3 Then
-                Dim result As Boolean = IsContinuous()
-                result = IsOK()
+                IsContinuous()
+                IsOK()
             End If
         Catch ex As Exception
         End Try
@@ -98,7 +98,7 @@ Partial Public Class frmBraviTor
 
     Private Sub tbxDir_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbxDir.TextChanged
         Try
-            Dim result As Boolean = IsOK()
+            IsOK()
         Catch ex As Exception
         End Try
     End Sub
