@@ -444,7 +444,7 @@ Partial Public Class frmBraviTor
 
       Dim GeneratedRaster As Boolean = False
 
-      Dim TmpWS As IWorkspace = GetWorkSpace(_ScratchDir + "\Rasters")
+      Dim TmpWS As IWorkspace = GetWorkSpace(_ScratchDir + "/Rasters")
       Dim EFT As IEnumDataset = TmpWS.Datasets(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTRasterDataset)
       Dim RAS As IRasterDataset = EFT.Next
       Dim ToDelete As IDataset()
@@ -497,7 +497,7 @@ Partial Public Class frmBraviTor
   ''' <summary>
   ''' A raster is kept only when its trimmed, lowercased dataset name matches a raster still held in
   ''' one of the fields below and its workspace path equals the scratch "rasters" folder with a
-  ''' trailing backslash. Any exception returns True, so a failure keeps the raster rather than
+  ''' trailing slash. Any exception returns True, so a failure keeps the raster rather than
   ''' deleting it.
   ''' </summary>
   Private Function KeepRaster(ByVal Name As String) As Boolean
@@ -529,7 +529,7 @@ Partial Public Class frmBraviTor
           ds = rds
           Dim DSName As String = ds.Name.Trim.ToLower
           Dim WSDir As String = ds.Workspace.PathName.ToLower
-          Dim TmpDir As String = _ScratchDir.ToLower + "\rasters\"
+          Dim TmpDir As String = _ScratchDir.ToLower + "/rasters/"
           If Name = DSName And WSDir = TmpDir Then
             'Found it. Mark it as keep
             Found = True

@@ -135,19 +135,19 @@ Partial Public Class frmBraviTor
                         Case DurationProduct.SDate
                             ' The field is replaced with whatever SaveRaster returns, so later
                             ' steps use that returned raster rather than the one passed in.
-                            _DDStartDate = SaveRaster(_DDStartDate, _WorkingDir & "\Rasters", "DD_StDate")
+                            _DDStartDate = SaveRaster(_DDStartDate, _WorkingDir & "/Rasters", "DD_StDate")
                         Case DurationProduct.Mean
-                            _DDMean = SaveRaster(_DDMean, _WorkingDir & "\Rasters", "DD_Mean")
+                            _DDMean = SaveRaster(_DDMean, _WorkingDir & "/Rasters", "DD_Mean")
                         Case DurationProduct.Min
-                            _DDMin = SaveRaster(_DDMin, _WorkingDir & "\Rasters", "DD_Min")
+                            _DDMin = SaveRaster(_DDMin, _WorkingDir & "/Rasters", "DD_Min")
                         Case DurationProduct.Max
-                            _DDMax = SaveRaster(_DDMax, _WorkingDir & "\Rasters", "DD_Max")
+                            _DDMax = SaveRaster(_DDMax, _WorkingDir & "/Rasters", "DD_Max")
                         Case DurationProduct.Sum
-                            _DDSum = SaveRaster(_DDSum, _WorkingDir & "\Rasters", "DD_Sum")
+                            _DDSum = SaveRaster(_DDSum, _WorkingDir & "/Rasters", "DD_Sum")
                         Case DurationProduct.StDev
-                            _DDStdDev = SaveRaster(_DDStdDev, _WorkingDir & "\Rasters", "DD_StDev")
+                            _DDStdDev = SaveRaster(_DDStdDev, _WorkingDir & "/Rasters", "DD_StDev")
                         Case DurationProduct.DurationDays
-                            _DD = SaveRaster(_DD, _WorkingDir & "\Rasters", "DD")
+                            _DD = SaveRaster(_DD, _WorkingDir & "/Rasters", "DD")
                     End Select
                 Case DurationCatagory.MCDD
 
@@ -155,27 +155,27 @@ Partial Public Class frmBraviTor
 
                     Select Case Prod
                         Case DurationProduct.SDate
-                            _MCDDStartDate = SaveRaster(_MCDDStartDate, _WorkingDir & "\Rasters", "MCDD_StDate")
+                            _MCDDStartDate = SaveRaster(_MCDDStartDate, _WorkingDir & "/Rasters", "MCDD_StDate")
                         Case DurationProduct.Mean
-                            _MCDDMean = SaveRaster(_MCDDMean, _WorkingDir & "\Rasters", "MCDD_Mean")
+                            _MCDDMean = SaveRaster(_MCDDMean, _WorkingDir & "/Rasters", "MCDD_Mean")
                         Case DurationProduct.Min
-                            _MCDDMin = SaveRaster(_MCDDMin, _WorkingDir & "\Rasters", "MCDD_Min")
+                            _MCDDMin = SaveRaster(_MCDDMin, _WorkingDir & "/Rasters", "MCDD_Min")
                         Case DurationProduct.Max
-                            _MCDDMax = SaveRaster(_MCDDMax, _WorkingDir & "\Rasters", "MCDD_Max")
+                            _MCDDMax = SaveRaster(_MCDDMax, _WorkingDir & "/Rasters", "MCDD_Max")
                         Case DurationProduct.Sum
-                            _MCDDSum = SaveRaster(_MCDDSum, _WorkingDir & "\Rasters", "MCDD_Sum")
+                            _MCDDSum = SaveRaster(_MCDDSum, _WorkingDir & "/Rasters", "MCDD_Sum")
                         Case DurationProduct.StDev
-                            _MCDDStdDev = SaveRaster(_MCDDStdDev, _WorkingDir & "\Rasters", "MCDD_StDev")
+                            _MCDDStdDev = SaveRaster(_MCDDStdDev, _WorkingDir & "/Rasters", "MCDD_StDev")
                         Case DurationProduct.DurationDays
-                            _MCDD = SaveRaster(_MCDD, _WorkingDir & "\Rasters", "MCDD")
+                            _MCDD = SaveRaster(_MCDD, _WorkingDir & "/Rasters", "MCDD")
                         Case DurationProduct.Events
-                            _MCDD = SaveRaster(_MCDDEventCount, _WorkingDir & "\Rasters", "MCDD_EventCount")
+                            _MCDD = SaveRaster(_MCDDEventCount, _WorkingDir & "/Rasters", "MCDD_EventCount")
                     End Select
                 Case DurationCatagory.TimeStep
                     ' The name carries _Date, so each time step gets its own Day_ raster. _Date
                     ' starts at -1, so a call made before it is set writes Day_-1. The return
                     ' value is not kept, so _ModelValue still holds the same reference afterward.
-                    SaveRaster(_ModelValue, _WorkingDir & "\Rasters", "Day_" & _Date)
+                    SaveRaster(_ModelValue, _WorkingDir & "/Rasters", "Day_" & _Date)
                 Case DurationCatagory.Parameters
                     '2. Save the results
                     Dim row As Integer = 0
@@ -186,7 +186,7 @@ Partial Public Class frmBraviTor
                         Dim tmp() As Object = _ParameterInfoCollection(row)
                         ' Each entry is an object array where index 2 is the output name and index
                         ' 3 is the raster to save. The array needs at least four elements.
-                        SaveRaster(tmp(3), _WorkingDir & "\Rasters", tmp(2))
+                        SaveRaster(tmp(3), _WorkingDir & "/Rasters", tmp(2))
                     Next
             End Select
 

@@ -77,7 +77,7 @@ Partial Public Class frmBraviTor
             _TestDT.TableName = "Test Point"
 
             ' The X and Y in the file name keep results for different test points apart.
-            _TestDT.WriteXml(_WorkingDir & "\Metadata\Test Point (X " & _TestX & " Y " & _TestY & ").xml")
+            _TestDT.WriteXml(_WorkingDir & "/Metadata/Test Point (X " & _TestX & " Y " & _TestY & ").xml")
         Catch ex As Exception
         End Try
     End Sub
@@ -150,7 +150,7 @@ Partial Public Class frmBraviTor
     Private Sub LogFileOpen()
         Try
             ' Opened in append mode, so every run adds to the same Log.txt.
-            _LogFile = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "\Metadata\Log.txt", True)
+            _LogFile = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "/Metadata/Log.txt", True)
         Catch ex As Exception
         End Try
     End Sub
@@ -183,7 +183,7 @@ Partial Public Class frmBraviTor
     Private Sub ExportSettings()
         Try
             ' Appends, so Settings.txt builds up across runs.
-            Dim F As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "\Metadata\Settings.txt", True)
+            Dim F As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "/Metadata/Settings.txt", True)
 
             Dim N As System.Xml.XmlNode = GetXMLNodeByName(_XMLHeaderNode, "title")
 
@@ -225,7 +225,7 @@ Partial Public Class frmBraviTor
             ' writing.
             DS.Tables.Add(_TimeStepDT)
             DS.DataSetName = "TimeStepValues"
-            DS.WriteXml(_WorkingDir & "\Metadata\Time Step Values.xml")
+            DS.WriteXml(_WorkingDir & "/Metadata/Time Step Values.xml")
             _TimeStepDT = Nothing
         Catch ex As Exception
         End Try
@@ -234,7 +234,7 @@ Partial Public Class frmBraviTor
     Private Sub ExportModelHeaderFile()
         Try
             ' Uses the first checked model name as the file name.
-            _XMLHeaderFile.Save(_WorkingDir & "\Metadata\" & cbxModels.CheckedItems(0) & ".xml")
+            _XMLHeaderFile.Save(_WorkingDir & "/Metadata/" & cbxModels.CheckedItems(0) & ".xml")
         Catch ex As Exception
         End Try
     End Sub
@@ -366,17 +366,17 @@ Partial Public Class frmBraviTor
             AddLogText("Model expression(s): " & _ModelExp.Replace(vbCrLf, ";  "), LogLabel.LabelNone, , , , True)
 
             If chkEnableFilter.Checked And chkEnableFilter.Enabled Then
-                ' A " = " with a space on each side becomes " == ", because in map algebra a
-                ' single "=" assigns. With ">" and "5" and no second condition, the result is
+                ' An "=" operator becomes "==", because in map algebra a single "=" assigns. With
+                ' ">" and "5" and no second condition, the result is
                 ' "[FilteredValues] = Con([ModelValue] > 5, [ModelValue])". Cells that fail the
                 ' condition become NoData.
-                _FilterExp = "[FilteredValues] = Con([ModelValue] " & cboFilter1.Text.Replace(" = ", " == ") & " " & tbxFilter1.Text
+                _FilterExp = "[FilteredValues] = Con([ModelValue] " & If(cboFilter1.Text = "=", "==", cboFilter1.Text) & " " & tbxFilter1.Text
 
-                If cboFilter2.SelectedIndex > -1 Then
+                If cboFilter2.SelectedIndex > 0 Then
                     If radAND.Checked Then
-                        _FilterExp += " AND [ModelValue] " & cboFilter2.Text.Replace(" = ", " == ") & " " & tbxFilter2.Text
+                        _FilterExp += " AND [ModelValue] " & If(cboFilter2.Text = "=", "==", cboFilter2.Text) & " " & tbxFilter2.Text
                     Else
-                        _FilterExp += " OR [ModelValue] " & cboFilter2.Text.Replace(" = ", " == ") & " " & tbxFilter2.Text
+                        _FilterExp += " OR [ModelValue] " & If(cboFilter2.Text = "=", "==", cboFilter2.Text) & " " & tbxFilter2.Text
                     End If
                 End If
 

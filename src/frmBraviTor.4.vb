@@ -48,7 +48,7 @@ Partial Public Class frmBraviTor
     Private Sub RAEPrep()
         Try
             AddLogText("Setting raster analysis environment...", LogLabel.LabelNone, False, False, False, True)
-            Dim MyWorkSpace As IWorkspace = GetWorkSpace(_ScratchDir & "\Rasters")
+            Dim MyWorkSpace As IWorkspace = GetWorkSpace(_ScratchDir & "/Rasters")
             Dim ParamInfo() As Object = CType(_ParameterInfoCollection(1), Object())
             ' _RM itself serves as the analysis environment, so these settings apply to every
             ' ModelExecute run on it.

@@ -444,8 +444,8 @@ Partial Public Class frmBraviTor
         Try
             ' If the Rasters folder is missing, this throws and the outer handler skips the final
             ' delete, which leaves the scratch folder in place.
-            Dim dirs() As String = Directory.GetDirectories(_ScratchDir & "\Rasters")
-            Dim files() As String = Directory.GetFiles(_ScratchDir & "\Rasters")
+            Dim dirs() As String = Directory.GetDirectories(_ScratchDir & "/Rasters")
+            Dim files() As String = Directory.GetFiles(_ScratchDir & "/Rasters")
             Dim i As Integer = 0
             If files.Length > 0 Then
                 ' Each file is deleted on its own so that one locked file does not stop the rest.
@@ -484,9 +484,9 @@ Partial Public Class frmBraviTor
             ' also returns "".
             If Not RelativePath.Trim = "" Then
                 RelativeToAbsolutePath = RelativePath
-                If RelativeToAbsolutePath.StartsWith(".\") Then
-                    ' TrimStart removes every leading dot and keeps the backslash, so "Model" with
-                    ' ".\Data" gives "Model\Data".
+                If RelativeToAbsolutePath.StartsWith(".\") Or RelativeToAbsolutePath.StartsWith("./") Then
+                    ' TrimStart removes every leading dot and keeps the separator, so "Model" with
+                    ' "./Data" gives "Model/Data".
                     RelativeToAbsolutePath = tbxModelDir.Text & RelativeToAbsolutePath.TrimStart("."c)
                 End If
                 If CheckExists Then
@@ -513,8 +513,8 @@ Partial Public Class frmBraviTor
             ' CreateDirectory also makes any missing parent folders and does nothing if the folder
             ' already exists.
             System.IO.Directory.CreateDirectory(_WorkingDir)
-            System.IO.Directory.CreateDirectory(_WorkingDir & "\Rasters")
-            System.IO.Directory.CreateDirectory(_WorkingDir & "\Metadata")
+            System.IO.Directory.CreateDirectory(_WorkingDir & "/Rasters")
+            System.IO.Directory.CreateDirectory(_WorkingDir & "/Metadata")
         Catch ex As Exception
 
         End Try

@@ -26,7 +26,7 @@ Partial Public Class frmBraviTor
 #Region "Working Subs (Standard Working)"
 
     ''' <summary>
-    ''' Makes a new numbered workspace under C:\Temp with Rasters and DB subfolders and a new
+    ''' Makes a new numbered workspace under C:/Temp with Rasters and DB subfolders and a new
     ''' Almanac database. The command objects are reset first, so a failure leaves them Nothing
     ''' rather than pointing at an earlier workspace.
     ''' </summary>
@@ -40,17 +40,17 @@ Partial Public Class frmBraviTor
             _SQLCeConnection = Nothing
             _SQLCeEngine = Nothing
 
-            If Not IO.Directory.Exists("C:\Temp") Then IO.Directory.CreateDirectory("C:\Temp")
+            If Not IO.Directory.Exists("C:/Temp") Then IO.Directory.CreateDirectory("C:/Temp")
 
-            _ScratchDir = UniqueDir("C:\Temp", "Temp_Duration_Workspace_", True)
+            _ScratchDir = UniqueDir("C:/Temp", "Temp_Duration_Workspace_", True)
 
             ' An empty result means UniqueDir failed. In that case no subfolders or database are
             ' created.
             If _ScratchDir <> "" Then
-                IO.Directory.CreateDirectory(_ScratchDir & "\Rasters")
-                IO.Directory.CreateDirectory(_ScratchDir & "\DB")
+                IO.Directory.CreateDirectory(_ScratchDir & "/Rasters")
+                IO.Directory.CreateDirectory(_ScratchDir & "/DB")
 
-                CreateSDF(_ScratchDir & "\DB", "Almanac")
+                CreateSDF(_ScratchDir & "/DB", "Almanac")
             End If
 
         Catch ex As Exception
@@ -77,13 +77,13 @@ Partial Public Class frmBraviTor
                 Return UniqueDir
             End If
 
-            Do While Directory.Exists(BasePath & "\" & UniqueDirBaseName & I)
+            Do While Directory.Exists(BasePath & "/" & UniqueDirBaseName & I)
                 I = I + 1
             Loop
 
-            If Create = True Then Directory.CreateDirectory(BasePath & "\" & UniqueDirBaseName & I)
+            If Create = True Then Directory.CreateDirectory(BasePath & "/" & UniqueDirBaseName & I)
 
-            UniqueDir = BasePath & "\" & UniqueDirBaseName & I
+            UniqueDir = BasePath & "/" & UniqueDirBaseName & I
 
         Catch ex As Exception
             UniqueDir = ""
@@ -241,7 +241,7 @@ Partial Public Class frmBraviTor
                             If Not DatabasefnNode Is Nothing Then
 
                                 'Determine if there are XML files present and set the full path
-                                Dim DatabasefFN As String = RelativeToAbsolutePath(DatabaseDP & "\" & DatabasefnNode.InnerText, True, False)
+                                Dim DatabasefFN As String = RelativeToAbsolutePath(DatabaseDP & "/" & DatabasefnNode.InnerText, True, False)
 
                                 'Determine if there are XML files present and set the full path
                                 If DatabasefFN <> "" Then
@@ -255,7 +255,7 @@ Partial Public Class frmBraviTor
                                         ' A database is listed only when an .xsd with the same
                                         ' name sits beside the .xml. Otherwise it is skipped with
                                         ' a warning.
-                                        If File.Exists(DatabasefFN.ToLower.Replace(".xml", ".xsd")) Then
+                                        If File.Exists(Path.ChangeExtension(DatabasefFN, ".xsd")) Then
 
                                             'Create a temp DS and read the schema
                                             Dim tempDS As New DataSet
@@ -486,9 +486,9 @@ Partial Public Class frmBraviTor
         Try
             ' CreateDatabase creates a new .sdf file. The unique directory from CreateScratchDir
             ' means no earlier Almanac.sdf sits in that folder.
-            _SQLCeEngine = New SqlCeEngine("Data Source='" & Dir & "\" & Name & ".sdf'")
+            _SQLCeEngine = New SqlCeEngine("Data Source='" & Dir & "/" & Name & ".sdf'")
             _SQLCeEngine.CreateDatabase()
-            _SQLCeConnection = New SqlCeConnection("Data Source='" & Dir & "\" & Name & ".sdf'")
+            _SQLCeConnection = New SqlCeConnection("Data Source='" & Dir & "/" & Name & ".sdf'")
             _SQLCeCommand = New SqlCeCommand
             _SQLCeCommand.Connection = _SQLCeConnection
             ' The connection stays open so the later commands can run on it.

@@ -27,7 +27,7 @@ Partial Public Class frmBraviTor
                 _XMLHeaderFile = New System.Xml.XmlDocument
                 ' If Load throws, control jumps to the empty Catch, and the database list below is
                 ' not rebuilt for this model.
-                _XMLHeaderFile.Load(tbxModelDir.Text & "\" & cbxModels.CheckedItems(0) & ".xml")
+                _XMLHeaderFile.Load(tbxModelDir.Text & "/" & cbxModels.CheckedItems(0) & ".xml")
                 Dim _XMLHeaderNodeList As System.Xml.XmlNodeList = _XMLHeaderFile.ChildNodes
                 Dim _Node As System.Xml.XmlNode
                 Dim i As Int32
@@ -342,6 +342,7 @@ Partial Public Class frmBraviTor
             My.Settings.FilterEnabled = chkEnableFilter.Checked
             My.Settings.ModelParameters = chkModelParameters.Checked
             My.Settings.TimeStep = chkModelOutputForEachTimeStep.Checked
+            My.Settings.Save()
         Catch ex As Exception
         End Try
     End Sub
