@@ -56,7 +56,7 @@ Partial Public Class frmBraviTor
         End Try
     End Sub
 
-    Private Sub TestAddAtIndex(ByVal RowIndex As Integer, ByVal ColName As String, ByVal R As IRaster)
+    Private Sub TestAddAtIndex(ByVal ColName As String, ByVal R As IRaster)
         Try
             If Not _TestWriteTestData Then Exit Sub
 
@@ -64,7 +64,7 @@ Partial Public Class frmBraviTor
             Dim I As Integer = _TestDT.Columns.IndexOf(ColName)
 
             If I >= 0 And I <= _TestDT.Columns.Count - 1 Then
-                _TestDT.Rows(RowIndex).Item(I) = V
+                _TestDT.Rows(_TestDT.Rows.Count - 1).Item(I) = V
             End If
         Catch ex As Exception
         End Try

@@ -174,22 +174,22 @@ Partial Public Class frmBraviTor
             ModelCleanUp(True)
             If IsSelected(DurationCatagory.DD, DurationProduct.DurationDays) Then
                 CreateDD()
-                TestAddAtIndex(_TestDT.Rows.Count - 1, "DD", _DD)
+                TestAddAtIndex("DD", _DD)
             End If
             If IsSelected(DurationCatagory.MCDD, DurationProduct.DurationDays) Then
                 CreateMCDD()
-                TestAddAtIndex(_TestDT.Rows.Count - 1, "MCDD", _MCDD)
+                TestAddAtIndex("MCDD", _MCDD)
             End If
             ' Means are built only after the first pass, once the running sums cover every date.
             If IsSelected(DurationCatagory.DD, DurationProduct.Mean) Or _
            IsSelected(DurationCatagory.DD, DurationProduct.StDev) Then
                 CreateDDMean()
-                TestAddAtIndex(_TestDT.Rows.Count - 1, "DD_Mean", _DDMean)
+                TestAddAtIndex("DD_Mean", _DDMean)
             End If
             If IsSelected(DurationCatagory.MCDD, DurationProduct.Mean) Or _
             IsSelected(DurationCatagory.MCDD, DurationProduct.StDev) Then
                 CreateMCDDMean()
-                TestAddAtIndex(_TestDT.Rows.Count - 1, "MCDD_Mean", _MCDDMean)
+                TestAddAtIndex("MCDD_Mean", _MCDDMean)
             End If
 
 
@@ -229,7 +229,7 @@ Partial Public Class frmBraviTor
                 Next
                 If IsSelected(DurationCatagory.DD, DurationProduct.StDev) Then
                     CreateDDStdDev()
-                    TestAddAtIndex(_TestDT.Rows.Count - 1, "DD_StDev", _DDStdDev)
+                    TestAddAtIndex("DD_StDev", _DDStdDev)
                     _DDSumSquareDiff = Nothing
                     _DDSumSquareDiffPrev = Nothing
                     _DDSquareDiff = Nothing
@@ -237,7 +237,7 @@ Partial Public Class frmBraviTor
 
                 If IsSelected(DurationCatagory.MCDD, DurationProduct.StDev) Then
                     CreateMCDDStdDev()
-                    TestAddAtIndex(_TestDT.Rows.Count - 1, "MCDD_StDev", _MCDDStdDev)
+                    TestAddAtIndex("MCDD_StDev", _MCDDStdDev)
                     _MCDDTmpCount = Nothing
                     _MCDDTmpCountPrev = Nothing
                     _MCDDCountPrev = Nothing
