@@ -1,7 +1,7 @@
 Partial Public Class frmTestPoint
     Inherits System.Windows.Forms.Form
 
-    Private _Form As frmBraviTor
+    Private ReadOnly _Form As frmBraviTor
 
     ''' <summary>
     ''' Asks for the test point of Form. OK puts X and Y into the form's _TestX and _TestY; Cancel,

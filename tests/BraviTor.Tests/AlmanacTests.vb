@@ -3,11 +3,16 @@
 ''' a model without parameters.
 ''' </summary>
 Public Class AlmanacTests
+    Implements IDisposable
+
     Private ReadOnly Data As New TestFolder()
 
     Public Sub New()
         Data.WriteModel("Gauge Only", "[ModelValue] = X", True)
-        Data.WriteModel("Other", "[ModelValue] = X * 2", True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Data.Dispose()
     End Sub
 
     Private Function RunSteps(ByVal Setup As Action(Of Form)) As String

@@ -3,6 +3,8 @@
 ''' operators, and the choices kept from one start to the next.
 ''' </summary>
 Public Class PathAndSettingsTests
+    Implements IDisposable
+
     Private ReadOnly Data As New TestFolder()
 
     Public Sub New()
@@ -11,6 +13,10 @@ Public Class PathAndSettingsTests
         Data.WriteModel("Other", "[ModelValue] = [depth] * X", True, "depth")
         Data.WriteModel("Missing", "[ModelValue] = [flow] * X", True, "flow")
         Data.WriteDatabase("2011-05-01T00:00:00=2", "2011-05-02T00:00:00=3", "2011-05-03T00:00:00=0.5")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Data.Dispose()
     End Sub
 
     <Fact>

@@ -9,6 +9,8 @@
 ''' The longest wet spell of cell 3 is a tie, days 1-2 and days 4-5, and the later one counts.
 ''' </summary>
 Public Class RasterProductTests
+    Implements IDisposable
+
     Private ReadOnly Data As New TestFolder()
     Private Output As String
 
@@ -19,6 +21,10 @@ Public Class RasterProductTests
         Data.WriteModel("Presence", "[ModelValue] = Con([depth] * X - [base] > 0, 1)", False, "depth", "base")
         Data.WriteModel("Broken", "[ModelValue] = [depth] * ", True, "depth", "base")
         Data.WriteDatabase("2011-05-01T00:00:00=2", "2011-05-02T00:00:00=3", "2011-05-03T00:00:00=0.5", "2011-05-04T00:00:00=3", "2011-05-05T00:00:00=1")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Data.Dispose()
     End Sub
 
     Private Sub AssertGrid(ByVal Name As String, ByVal ParamArray Expected() As Double)

@@ -2,12 +2,18 @@
 ''' The command opens the tool, and the tool opens its dialogs.
 ''' </summary>
 Public Class StartTests
+    Implements IDisposable
+
     Private ReadOnly Data As New TestFolder()
 
     Public Sub New()
         Data.WriteModel("Wet", "[ModelValue] = X", True)
         Data.WriteModel("Dry", "[ModelValue] = X", False)
         Data.WriteDatabase("2011-05-01T00:00:00=1.5", "2011-05-02T00:00:00=2.5")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Data.Dispose()
     End Sub
 
     <Fact>

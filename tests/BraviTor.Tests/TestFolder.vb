@@ -4,6 +4,8 @@
 ''' the tool's output.
 ''' </summary>
 Friend Class TestFolder
+    Implements IDisposable
+
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "BraviTor Tests", Guid.NewGuid().ToString("N"))
 
     Public ReadOnly Property ModelDir As String
@@ -22,6 +24,10 @@ Friend Class TestFolder
         Directory.CreateDirectory(Path.Combine(ModelDir, "Grids"))
         Directory.CreateDirectory(Path.Combine(ModelDir, "Gauge"))
         Directory.CreateDirectory(OutDir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Root, True)
     End Sub
 
     ''' <summary>
