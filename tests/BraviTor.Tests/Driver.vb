@@ -91,7 +91,15 @@ Friend Module Driver
         Return Output
     End Function
 
-    Public Sub InvokeKey(ByVal F As Form, ByVal Key As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(F, New Object() {New KeyEventArgs(Key)})
+    ''' <summary>
+    ''' Presses Ctrl+T, types X and Y into the test point dialog and presses Button there.
+    ''' </summary>
+    Public Sub EnterTestPoint(ByVal F As Form, ByVal X As String, ByVal Y As String, Optional ByVal Button As String = "btnOK")
+        WhenShown("frmTestPoint", Sub(T)
+                                      Find(Of TextBox)(T, "tbxX").Text = X
+                                      Find(Of TextBox)(T, "tbxY").Text = Y
+                                      Find(Of Button)(T, Button).PerformClick()
+                                  End Sub)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(F, New Object() {New KeyEventArgs(Keys.Control Or Keys.T)})
     End Sub
 End Module

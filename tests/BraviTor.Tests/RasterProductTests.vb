@@ -107,12 +107,7 @@ Public Class RasterProductTests
     <Fact>
     Public Sub TestPointRecordsItsCellForEachStep()
         RunTool(Sub(F)
-                    WhenShown("frmTestPoint", Sub(T)
-                                                  Find(Of TextBox)(T, "tbxX").Text = "1.5"
-                                                  Find(Of TextBox)(T, "tbxY").Text = "1.5"
-                                                  Find(Of Button)(T, "btnOK").PerformClick()
-                                              End Sub)
-                    InvokeKey(F, Keys.Control Or Keys.T)
+                    EnterTestPoint(F, "1.5", "1.5")
                     OpenModel(F, Data, "Inundation")
                     Check(F, "dgvDDProducts", 0)
                     Output = RunOK(F, Data)

@@ -78,21 +78,12 @@ Public Class StartTests
     <Fact>
     Public Sub TestPointDialogSetsXAndYOnOKOnly()
         RunTool(Sub(F)
-                    WhenShown("frmTestPoint", Sub(T)
-                                                  Find(Of TextBox)(T, "tbxX").Text = "10.5"
-                                                  Find(Of TextBox)(T, "tbxY").Text = "20.5"
-                                                  Find(Of Button)(T, "btnOK").PerformClick()
-                                              End Sub)
-                    InvokeKey(F, Keys.Control Or Keys.T)
+                    EnterTestPoint(F, "10.5", "20.5")
                     Assert.Equal(10.5, F._TestX)
                     Assert.Equal(20.5, F._TestY)
                     Assert.True(F._TestWriteTestData)
 
-                    WhenShown("frmTestPoint", Sub(T)
-                                                  Find(Of TextBox)(T, "tbxX").Text = "1"
-                                                  Find(Of Button)(T, "btnCancel").PerformClick()
-                                              End Sub)
-                    InvokeKey(F, Keys.Control Or Keys.T)
+                    EnterTestPoint(F, "1", "2", "btnCancel")
                     Assert.Equal(10.5, F._TestX)
                 End Sub)
     End Sub
