@@ -220,11 +220,7 @@ Namespace ESRI.ArcGIS.GeoAnalyst
             ElseIf T.StartsWith("[") Then
                 Return _Cells(T.Trim("["c, "]"c).Trim())
             ElseIf Char.IsDigit(T(0)) OrElse T(0) = "."c Then
-                Dim Constant(_Count - 1) As Double
-                For I As Integer = 0 To _Count - 1
-                    Constant(I) = Double.Parse(T, CultureInfo.InvariantCulture)
-                Next
-                Return Constant
+                Return Enumerable.Repeat(Double.Parse(T, CultureInfo.InvariantCulture), _Count).ToArray()
             ElseIf Not Char.IsLetter(T(0)) AndAlso T(0) <> "_"c Then
                 Throw New FormatException("Unexpected '" & T & "'.")
             End If
