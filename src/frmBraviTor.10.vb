@@ -209,23 +209,24 @@ Partial Public Class frmBraviTor
       lblMsg1.Text = "Saving output products..."
       AddLogText("Saving output products...", LogLabel.LabelNone, False, True, False, False)
       Dim i As Int32 = 0
+      Dim Saved As Boolean = True
       ' Products are saved in a fixed order: all daily products first, then the multi-day ones.
       ' The counter advances only for selected products.
       If IsSelected(DurationCatagory.DD, DurationProduct.DurationDays) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.DurationDays)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.DurationDays) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
       End If
 
       If IsSelected(DurationCatagory.DD, DurationProduct.SDate) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.SDate)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.SDate) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.DD, DurationProduct.Mean) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.Mean)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.Mean) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
@@ -233,14 +234,14 @@ Partial Public Class frmBraviTor
 
 
       If IsSelected(DurationCatagory.DD, DurationProduct.Min) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.Min)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.Min) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.DD, DurationProduct.Max) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.Max)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.Max) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
@@ -248,35 +249,35 @@ Partial Public Class frmBraviTor
 
 
       If IsSelected(DurationCatagory.DD, DurationProduct.Sum) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.Sum)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.Sum) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.DD, DurationProduct.StDev) Then
-        SaveRasterOutput(DurationCatagory.DD, DurationProduct.StDev)
+        Saved = SaveRasterOutput(DurationCatagory.DD, DurationProduct.StDev) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.DurationDays) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.DurationDays)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.DurationDays) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.SDate) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.SDate)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.SDate) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.Mean) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Mean)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Mean) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
@@ -284,14 +285,14 @@ Partial Public Class frmBraviTor
 
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.Min) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Min)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Min) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.Max) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Max)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Max) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
@@ -299,14 +300,14 @@ Partial Public Class frmBraviTor
 
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.Sum) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Sum)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Sum) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
 
       If IsSelected(DurationCatagory.MCDD, DurationProduct.StDev) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.StDev)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.StDev) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
@@ -314,12 +315,16 @@ Partial Public Class frmBraviTor
 
       ' Events exists only for the multi-day category.
       If IsSelected(DurationCatagory.MCDD, DurationProduct.Events) Then
-        SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Events)
+        Saved = SaveRasterOutput(DurationCatagory.MCDD, DurationProduct.Events) And Saved
         i += 1
         PBValue(PB1, i, _NumProducts, False, "")
 
       End If
-      AddLogText("...Saving output was successful", LogLabel.LabelNone, False, False, False, False)
+      If Saved Then
+        AddLogText("...Saving output was successful", LogLabel.LabelNone, False, False, False, False)
+      Else
+        AddLogText("Saving output products", LogLabel.LabelError, False, False, False, False)
+      End If
 
     Catch ex As Exception
       LogException(ex)

@@ -181,9 +181,10 @@ Partial Public Class frmBraviTor
 #Region " Other Export "
 
     Private Sub ExportSettings()
+        Dim F As StreamWriter = Nothing
         Try
             ' Appends, so Settings.txt builds up across runs.
-            Dim F As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "/Metadata/Settings.txt", True)
+            F = My.Computer.FileSystem.OpenTextFileWriter(_WorkingDir & "/Metadata/Settings.txt", True)
 
             Dim N As System.Xml.XmlNode = GetXMLNodeByName(_XMLHeaderNode, "title")
 
@@ -215,6 +216,9 @@ Partial Public Class frmBraviTor
             F = Nothing
 
         Catch ex As Exception
+            If Not F Is Nothing Then F.Close()
+            AddLogText("Exporting settings", LogLabel.LabelError)
+            LogException(ex)
         End Try
     End Sub
 
@@ -228,6 +232,7 @@ Partial Public Class frmBraviTor
             DS.WriteXml(_WorkingDir & "/Metadata/Time Step Values.xml")
             _TimeStepDT = Nothing
         Catch ex As Exception
+            AddLogText("Exporting time step values", LogLabel.LabelError)
         End Try
     End Sub
 
@@ -236,6 +241,7 @@ Partial Public Class frmBraviTor
             ' Uses the first checked model name as the file name.
             _XMLHeaderFile.Save(_WorkingDir & "/Metadata/" & cbxModels.CheckedItems(0) & ".xml")
         Catch ex As Exception
+            AddLogText("Exporting model description file", LogLabel.LabelError)
         End Try
     End Sub
 
@@ -453,11 +459,10 @@ Partial Public Class frmBraviTor
         Try
             AddLogText("Creating raster model for date, " & D & "...", , , True)
 
-            ' Every capital "X" in the model text is replaced with the time-step value, and the
-            ' match is case-sensitive. For example, V = 2.5 turns "[ModelValue] = [a] * X" into
-            ' "[ModelValue] = [a] * 2.5". Symbols and function names that contain a capital X are
-            ' replaced as well.
-            Dim Exp As String = _ModelExp.Replace("X", V)
+            ' Every capital "X" that stands alone outside square brackets is replaced with the
+            ' time-step value, written with a decimal point whatever the culture. For example,
+            ' V = 2.5 turns "[ModelValue] = [aX] * X" into "[ModelValue] = [aX] * 2.5".
+            Dim Exp As String = System.Text.RegularExpressions.Regex.Replace(_ModelExp, "\[[^\]]*\]|\bX\b", Function(M) If(M.Value = "X", V.ToString(System.Globalization.CultureInfo.InvariantCulture), M.Value))
 
             _ModelValue = Nothing
 
@@ -475,14 +480,14 @@ Partial Public Class frmBraviTor
 
             _RM.Script = Exp
 
-            ' A failure here returns before ModelCleanUp, leaving _ModelValue as Nothing and the
-            ' current _RM in place.
+            ' A failure here cleans up the model and returns, leaving _ModelValue as Nothing.
             Try
                 AddLogText("Executing map algebra expression(s): " & Exp.Replace(vbCrLf, ";  "), , , , , True)
                 _RM.Execute()
             Catch ex As Exception
                 AddLogText("Could execute expression (" & Exp.Replace(vbCrLf, ";  ") & ")", LogLabel.LabelError, , , , True)
                 LogException(ex)
+                ModelCleanUp()
                 Exit Sub
             End Try
 
@@ -501,6 +506,7 @@ Partial Public Class frmBraviTor
             Catch ex As Exception
                 AddLogText("Could retrieve bound raster (" & RasterName & ")", LogLabel.LabelError, , , , True)
                 LogException(ex)
+                ModelCleanUp()
                 Exit Sub
             End Try
 
@@ -643,7 +649,7 @@ Partial Public Class frmBraviTor
                         AddLogText("Verify workspace,  " & WS, , , , True, True)
 
                         If W Is Nothing Then
-                            AddLogText("Could not verify workspace,  " & WS, , , , True)
+                            AddLogText("Could not verify workspace,  " & WS, LogLabel.LabelError, , , True)
                             _ParameterInfoCollection = Nothing
                             Verified = False
                             Exit For

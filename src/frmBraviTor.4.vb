@@ -283,8 +283,8 @@ Partial Public Class frmBraviTor
             If Not ContinuousNode.InnerText.ToLower.Trim = "true" Then
                 gbxValueFilter.Enabled = False
                 chkEnableFilter.Enabled = False
-                gbxValueFilter1.Enabled = True
-                gbxValueFilter2.Enabled = True
+                gbxValueFilter1.Enabled = False
+                gbxValueFilter2.Enabled = False
                 cboFilter1.Enabled = False
                 cboFilter2.Enabled = False
                 tbxFilter1.Enabled = False
@@ -343,8 +343,9 @@ Partial Public Class frmBraviTor
             Dim Month As Int32 = Convert.ToInt32(numDays.Value)
             ' CInt rounds to the nearest integer, with halves going to even, so the end date can
             ' move later as well as earlier. 31 days with numDays 7 gives 4.43, which rounds to 4,
-            ' for 28 days. 12 days gives 1.71, which rounds to 2, for 14 days.
-            Dim NumMonths As Int32 = CInt(MaxJulianDay / Month)
+            ' for 28 days. 12 days gives 1.71, which rounds to 2, for 14 days. A span shorter than
+            ' half a period still gets one period.
+            Dim NumMonths As Int32 = Math.Max(1, CInt(MaxJulianDay / Month))
             Dim JulianDay As Int32 = Month * NumMonths
             newEndDate = DateAdd(DateInterval.Day, JulianDay - 1, StartDate)
             ' Drops just one period when the rounded end date passes the picker's MaxDate.

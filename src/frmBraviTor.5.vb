@@ -508,7 +508,7 @@ Partial Public Class frmBraviTor
     Private Sub CreateWorkingDir()
         Try
             ' _WorkingDir is set before the folders are created, so it keeps the text even when
-            ' creation fails, because errors are swallowed.
+            ' creation fails. The failure is shown in the log box, as the log file can't be opened.
             _WorkingDir = tbxDir.Text
             ' CreateDirectory also makes any missing parent folders and does nothing if the folder
             ' already exists.
@@ -516,7 +516,7 @@ Partial Public Class frmBraviTor
             System.IO.Directory.CreateDirectory(_WorkingDir & "/Rasters")
             System.IO.Directory.CreateDirectory(_WorkingDir & "/Metadata")
         Catch ex As Exception
-
+            AddLogText("Creating output directory: " & _WorkingDir, LogLabel.LabelError)
         End Try
     End Sub
 

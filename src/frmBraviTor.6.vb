@@ -54,8 +54,8 @@ Partial Public Class frmBraviTor
             End If
 
         Catch ex As Exception
-
-
+            AddLogText("Creating scratch workspace", LogLabel.LabelError)
+            LogException(ex)
         End Try
 
     End Sub
@@ -495,7 +495,8 @@ Partial Public Class frmBraviTor
             _SQLCeConnection.Open()
 
         Catch ex As Exception
-
+            AddLogText("Creating SQL Server Compact database", LogLabel.LabelError)
+            LogException(ex)
         End Try
 
     End Sub
@@ -541,8 +542,9 @@ Partial Public Class frmBraviTor
                 'Populate the parameters
                 Dim D As Date = CurrentRow("Date")
                 ' A Date or Value that cannot be converted throws outside the inner Try. That ends
-                ' the whole import through the outer handler.
-                Dim V As Double = CurrentRow("Value")
+                ' the whole import through the outer handler. The XML text of Value is read with a
+                ' decimal point whatever the culture.
+                Dim V As Double = Convert.ToDouble(CurrentRow("Value"), System.Globalization.CultureInfo.InvariantCulture)
 
                 'Set the parameter values
                 _SqlCeParameterD.Value = D

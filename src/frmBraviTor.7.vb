@@ -249,6 +249,8 @@ Partial Public Class frmBraviTor
 
             AddLogText("...successfully applied time step", LogLabel.LabelNone, False, False, False, False)
         Catch ex As Exception
+            AddLogText("Applying time step", LogLabel.LabelError, False, False, False, False)
+            LogException(ex)
         End Try
     End Sub 'ApplyTimeStep
 

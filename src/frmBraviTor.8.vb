@@ -290,7 +290,7 @@ Partial Public Class frmBraviTor
 #Region "GUI"
     ''' <summary>
     ''' The buttons stay disabled for the whole run so a second click cannot start an overlapping
-    ''' analysis.
+    ''' analysis. However the run ends, the tabs, Browse and OK are given back afterwards.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Try
@@ -348,17 +348,24 @@ Partial Public Class frmBraviTor
             EndDT = Now
             AddLogText(GetElapsedTime(_StartDT, EndDT), LogLabel.LabelNone, False, True, False, False)
 
-            ' This clears the progress bar and message. btnOK and btnBrowse are not re-enabled
-            ' here.
+            ' This clears the progress bar and message. btnOK and btnBrowse are re-enabled in
+            ' Finally.
             PB1.Value = 0
             lblMsg1.Text = ""
             LogFileClose()
         Catch ex As Exception
-            ' An exception anywhere above only appends the stack trace and message to the log. No
-            ' dialog is shown.
+            ' An exception anywhere above appends the stack trace and message to the log, then
+            ' releases the run's objects and scratch folder and closes the log. No dialog is shown.
             LogFileAppend(vbNewLine & "ERROR: " & vbNewLine & _
                           _Indent & "StackTrace: " & ex.StackTrace.ToString() & vbNewLine & vbNewLine & _
                           _Indent & "Message: " & ex.Message & vbNewLine)
+            ResetClassVariables()
+            DeleteScratchDir()
+            LogFileClose()
+        Finally
+            _LockTC = False
+            btnBrowse.Enabled = True
+            IsOK()
         End Try
     End Sub
 

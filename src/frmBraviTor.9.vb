@@ -13,6 +13,7 @@ Partial Public Class frmBraviTor
             ' Reset first so that a load that fails below leaves no header from the previously
             ' chosen model.
             _XMLHeaderFile = Nothing
+            _XMLHeaderNode = Nothing
             ' The list acts as single-choice: the selected item becomes the only checked one. With
             ' a single item this block is skipped, so that item is not checked automatically.
             If cbxModels.Items.Count > 1 Then
@@ -25,8 +26,7 @@ Partial Public Class frmBraviTor
             If cbxModels.CheckedItems.Count > 0 Then
                 btnHeader.Enabled = True
                 _XMLHeaderFile = New System.Xml.XmlDocument
-                ' If Load throws, control jumps to the empty Catch, and the database list below is
-                ' not rebuilt for this model.
+                ' If Load throws, the Catch clears the previous model's database list and logs it.
                 _XMLHeaderFile.Load(tbxModelDir.Text & "/" & cbxModels.CheckedItems(0) & ".xml")
                 Dim _XMLHeaderNodeList As System.Xml.XmlNodeList = _XMLHeaderFile.ChildNodes
                 Dim _Node As System.Xml.XmlNode
@@ -53,6 +53,12 @@ Partial Public Class frmBraviTor
                 btnHeader.Enabled = False
             End If
         Catch ex As Exception
+            If cbxModels.CheckedItems.Count > 0 Then
+                cboDatabases.Items.Clear()
+                _DBFN = Nothing
+                _DBDT = Nothing
+                AddLogText("Cannot load the header file: " & cbxModels.CheckedItems(0) & ".xml", LogLabel.LabelError)
+            End If
         End Try
     End Sub
 
@@ -137,11 +143,10 @@ Partial Public Class frmBraviTor
         End Try
     End Sub
 
-    Private Sub tbxFilter2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbxFilter2.TextChanged
+    Private Sub tbxFilter2_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbxFilter2.Leave
         Try
-            ' Clearing the text raises TextChanged again, and this early exit ends that second
-            ' call. Because the check runs on every keystroke, any partial entry IsNumeric
-            ' rejects, such as a lone "-", is cleared at once.
+            ' Checked only when focus leaves, as for the first filter, so a partial entry such as
+            ' a lone "-" survives while typing.
             If tbxFilter2.Text = "" Then Exit Sub
             If IsNumeric(tbxFilter2.Text) = False Then tbxFilter2.Text = ""
         Catch ex As Exception

@@ -62,4 +62,20 @@ Public Class AlmanacTests
                                         End Sub)
         Assert.Equal({"2011-06-01 00:00=2", "2011-06-04 00:00=2", "2011-06-07 00:00=5"}, TimeSteps(Output))
     End Sub
+
+    ''' <summary>
+    ''' A range of two days with a step of five still gets one whole step.
+    ''' </summary>
+    <Fact>
+    Public Sub StepLongerThanTwiceTheRangeMakesOneWholeStep()
+        Data.WriteDatabase("2011-06-01T00:00:00=1", "2011-06-02T00:00:00=2", "2011-06-03T00:00:00=3", "2011-06-07T00:00:00=4")
+        Dim Output As String = RunSteps(Sub(F)
+                                            Find(Of DateTimePicker)(F, "dtpStart").Value = #6/2/2011#
+                                            Find(Of DateTimePicker)(F, "dtpEnd").Value = #6/3/2011#
+                                            Find(Of NumericUpDown)(F, "numDays").Value = 5
+                                            Find(Of RadioButton)(F, "radMultipulDays").Checked = True
+                                            Assert.Equal(#6/6/2011#, Find(Of DateTimePicker)(F, "dtpEnd").Value)
+                                        End Sub)
+        Assert.Equal({"2011-06-02 00:00=2.5"}, TimeSteps(Output))
+    End Sub
 End Class

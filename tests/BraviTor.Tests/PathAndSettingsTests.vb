@@ -32,6 +32,20 @@ Public Class PathAndSettingsTests
     End Sub
 
     ''' <summary>
+    ''' A listed model whose file can no longer be read keeps nothing of the model chosen before it.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelWhoseFileCannotBeLoadedOffersNoDatabase()
+        RunTool(Sub(F)
+                    OpenModel(F, Data, "Inundation")
+                    File.WriteAllText(Path.Combine(Data.ModelDir, "Other.xml"), "<model_description_file>")
+                    OpenModel(F, Data, "Other")
+                    Assert.Empty(Find(Of ComboBox)(F, "cboDatabases").Items)
+                    Assert.Contains("ERROR:  Cannot load the header file: Other.xml", Find(Of TextBox)(F, "tbxLog").Text)
+                End Sub)
+    End Sub
+
+    ''' <summary>
     ''' "=" with 4 and a blank second operator: only cell 1 (depth 2) reaches 4, on days 1 and 2.
     ''' </summary>
     <Fact>

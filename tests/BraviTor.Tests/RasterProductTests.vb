@@ -119,6 +119,29 @@ Public Class RasterProductTests
         Assert.Equal("3", CStr(Rows(4)("DD")))
     End Sub
 
+    ''' <summary>
+    ''' Only the X that stands alone takes the gauge value, and 0.5 stays 0.5 where the decimal
+    ''' separator is a comma.
+    ''' </summary>
+    <Fact>
+    Public Sub SymbolWithXAndCommaCultureRunAsWritten()
+        Data.WriteGrid("baseX", 2, 2, 2, 2, 2)
+        Data.WriteModel("InundationX", "[ModelValue] = [depth] * X - [baseX]", True, "depth", "baseX")
+        Dim Culture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            RunTool(Sub(F)
+                        OpenModel(F, Data, "InundationX")
+                        Check(F, "dgvDDProducts", 0)
+                        Output = RunOK(F, Data)
+                    End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+        Assert.Contains("[ModelValue] = [depth] * 0.5 - [baseX]", Log())
+        AssertGrid("DD", 2, 3, Double.NaN, 4)
+    End Sub
+
     <Fact>
     Public Sub ExpressionThatDoesNotParseIsLoggedAsAnError()
         RunTool(Sub(F)
