@@ -177,7 +177,6 @@ Partial Public Class frmBraviTor
                     ' value is not kept, so _ModelValue still holds the same reference afterward.
                     SaveRaster(_ModelValue, _WorkingDir & "/Rasters", "Day_" & _Date)
                 Case DurationCatagory.Parameters
-                    '2. Save the results
                     Dim row As Integer = 0
                     ' The VB Collection is 1-based, so the loop runs from 1 to Count. An empty
                     ' collection saves nothing. If the collection is Nothing, the call throws and

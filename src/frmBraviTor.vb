@@ -23,7 +23,6 @@ Imports System.IO
 Imports System.Xml
 Imports System.Math
 
-'@ T 92
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmBraviTor
     Inherits System.Windows.Forms.Form
@@ -138,7 +137,6 @@ Partial Public Class frmBraviTor
     ''' </summary>
     Private _StartDT As DateTime
 
-    '@Comment T 97
     Private _App As IApplication
     Private _Doc As ESRI.ArcGIS.ArcMapUI.IMxDocument
     Private _Map As IMap
@@ -176,7 +174,7 @@ Partial Public Class frmBraviTor
     ''' </summary>
     Dim _ModelValue As IRaster
 
-    Dim _DDStartDate As IRaster             '@Test T 52 - added starting date and _TmpStartDate fields
+    Dim _DDStartDate As IRaster
     Dim _DDStartDatePrev As IRaster
     Dim _DDCount As IRaster
     Dim _DDCountPrev As IRaster
@@ -193,13 +191,13 @@ Partial Public Class frmBraviTor
     Dim _DDSumSquareDiffPrev As IRaster
     Dim _DDStdDev As IRaster
 
-    Dim _MCDDTmpCount As IRaster                '@ Test
+    Dim _MCDDTmpCount As IRaster
     Dim _MCDDTmpCountPrev As IRaster
     Dim _MCDDCount As IRaster
     Dim _MCDDCountPrev As IRaster
     Dim _MCDD As IRaster
 
-    '@ Test T 52 intermediate start dates
+    ' Intermediate start dates
     Dim _MCDDTmpStartDate As IRaster
     Dim _MCDDTmpStartDatePrev As IRaster
     Dim _MCDDStartDatePrev As IRaster
@@ -207,25 +205,24 @@ Partial Public Class frmBraviTor
     Dim _MCDDEventCount As IRaster
     Dim _MCDDEventCountPrev As IRaster
 
-    Dim _MCDDTmpSum As IRaster          '@ Test T 54
-    Dim _MCDDTmpSumPrev As IRaster          '@ Test T 54
-    Dim _MCDDSumPrev As IRaster                '@ Test T 54
+    Dim _MCDDTmpSum As IRaster
+    Dim _MCDDTmpSumPrev As IRaster
+    Dim _MCDDSumPrev As IRaster
     Dim _MCDDSum As IRaster
-    Dim _MCDDMean As IRaster            '@ Test T 53
-    Dim _MCDDTmpMin As IRaster          '@ Test T 67
-    Dim _MCDDTmpMinPrev As IRaster          '@ Test T 67
+    Dim _MCDDMean As IRaster
+    Dim _MCDDTmpMin As IRaster
+    Dim _MCDDTmpMinPrev As IRaster
     Dim _MCDDMin As IRaster
-    Dim _MCDDMinPrev As IRaster             '@ Test T 57
-    Dim _MCDDTmpMax As IRaster          '@ Test T 67
-    Dim _MCDDTmpMaxPrev As IRaster          '@ Test T 67
-    Dim _MCDDMax As IRaster             '@ Test T 67
+    Dim _MCDDMinPrev As IRaster
+    Dim _MCDDTmpMax As IRaster
+    Dim _MCDDTmpMaxPrev As IRaster
+    Dim _MCDDMax As IRaster
     Dim _MCDDMaxPrev As IRaster
     Dim _MCDDSquareDiff As IRaster
-    Dim _MCDDTmpSumSquareDiff As IRaster            'Test T 58 second sum of square differences
-    Dim _MCDDTmpSumSquareDiffPrev As IRaster        'Test T 58 second sum of square differences
+    Dim _MCDDTmpSumSquareDiff As IRaster            'Second sum of square differences
+    Dim _MCDDTmpSumSquareDiffPrev As IRaster        'Second sum of square differences
     Dim _MCDDSumSquareDiff As IRaster
-    Dim _MCDDSumSquareDiffPrev As IRaster       '@ Test
+    Dim _MCDDSumSquareDiffPrev As IRaster
     Dim _MCDDStdDev As IRaster
 #End Region
 End Class
-'@QA T 110
