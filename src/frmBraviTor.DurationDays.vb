@@ -147,7 +147,7 @@ Partial Public Class frmBraviTor
                         CreateMCDDEventCount()
                     End If
                 End If
-                If _TestWriteTestData Then test(StartDate, GageValue)
+                If _TestWriteTestData Then TestAddTimeStep(StartDate, GageValue)
 
                 PBValue(PB1, TimeStepIndex, _TimeStepDT.Rows.Count - 1, False, "")
             Next
@@ -339,36 +339,36 @@ Partial Public Class frmBraviTor
             StartDate = dtpStart.Value
             Dim EndDate As Date = dtpEnd.Value
             ' This is an inclusive day count: 1 to 31 March gives 31.
-            Dim MaxJulianDay As Int32 = CInt(DateDiff("d", StartDate, EndDate) + 1)
-            Dim Month As Int32 = Convert.ToInt32(numDays.Value)
+            Dim SpanDays As Int32 = CInt(DateDiff("d", StartDate, EndDate) + 1)
+            Dim PeriodDays As Int32 = Convert.ToInt32(numDays.Value)
             ' CInt rounds to the nearest integer, with halves going to even, so the end date can
             ' move later as well as earlier. 31 days with numDays 7 gives 4.43, which rounds to 4,
             ' for 28 days. 12 days gives 1.71, which rounds to 2, for 14 days. A span shorter than
             ' half a period still gets one period.
-            Dim NumMonths As Int32 = Math.Max(1, CInt(MaxJulianDay / Month))
-            Dim JulianDay As Int32 = Month * NumMonths
-            newEndDate = DateAdd(DateInterval.Day, JulianDay - 1, StartDate)
+            Dim NumPeriods As Int32 = Math.Max(1, CInt(SpanDays / PeriodDays))
+            Dim RoundedSpanDays As Int32 = PeriodDays * NumPeriods
+            newEndDate = DateAdd(DateInterval.Day, RoundedSpanDays - 1, StartDate)
             ' Drops just one period when the rounded end date passes the picker's MaxDate.
-            If DateTime.Compare(newEndDate, dtpEnd.MaxDate) > 0 And NumMonths > 1 Then
-                NumMonths = NumMonths - 1
-                JulianDay = Month * NumMonths
-                newEndDate = DateAdd(DateInterval.Day, JulianDay - 1, StartDate)
+            If DateTime.Compare(newEndDate, dtpEnd.MaxDate) > 0 And NumPeriods > 1 Then
+                NumPeriods = NumPeriods - 1
+                RoundedSpanDays = PeriodDays * NumPeriods
+                newEndDate = DateAdd(DateInterval.Day, RoundedSpanDays - 1, StartDate)
             End If
             ' If a single period still passes MaxDate, the end date is clamped to MaxDate and
             ' numDays shrinks to the remaining span.
-            If DateTime.Compare(newEndDate, dtpEnd.MaxDate) > 0 And NumMonths = 1 Then
+            If DateTime.Compare(newEndDate, dtpEnd.MaxDate) > 0 And NumPeriods = 1 Then
                 newEndDate = dtpEnd.MaxDate
                 dtpEnd.Value = newEndDate
-                Dim Quarter As Int32 = CInt(DateDiff("d", StartDate, newEndDate) + 1)
+                Dim RemainingDays As Int32 = CInt(DateDiff("d", StartDate, newEndDate) + 1)
                 ' A span of one day or less switches the form to single-day mode.
-                If Quarter <= 1 Then
+                If RemainingDays <= 1 Then
                     radDay.Checked = True
                 Else
-                    numDays.Value = (Quarter)
+                    numDays.Value = (RemainingDays)
                 End If
                 Exit Sub
             End If
-            newEndDate = DateAdd(DateInterval.Day, JulianDay - 1, StartDate)
+            newEndDate = DateAdd(DateInterval.Day, RoundedSpanDays - 1, StartDate)
             dtpEnd.Value = newEndDate
         Catch ex As Exception
         End Try

@@ -82,7 +82,7 @@ Partial Public Class frmBraviTor
         End Try
     End Sub
 
-    Private Sub test(ByVal D As Date, ByVal V As Double)
+    Private Sub TestAddTimeStep(ByVal D As Date, ByVal V As Double)
 
         Try
             If Not _TestWriteTestData Then Exit Sub

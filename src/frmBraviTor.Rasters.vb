@@ -450,8 +450,8 @@ Partial Public Class frmBraviTor
       Dim GeneratedRaster As Boolean = False
 
       Dim TmpWS As IWorkspace = GetWorkSpace(_ScratchDir + "/Rasters")
-      Dim EFT As IEnumDataset = TmpWS.Datasets(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTRasterDataset)
-      Dim RAS As IRasterDataset = EFT.Next
+      Dim RasterDatasets As IEnumDataset = TmpWS.Datasets(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTRasterDataset)
+      Dim RAS As IRasterDataset = RasterDatasets.Next
       Dim ToDelete As IDataset()
       Dim DS As IDataset
       Dim Name As String
@@ -476,7 +476,7 @@ Partial Public Class frmBraviTor
         End If
 
 
-        RAS = EFT.Next
+        RAS = RasterDatasets.Next
       End While
 
       If Not ToDelete Is Nothing Then

@@ -17,9 +17,9 @@ Partial Public Class frmBraviTor
             _TestPoint.Y = _TestY
             ' Slot 3 of entry 1 is taken as the reference raster. A missing entry or a non-raster
             ' there ends the setup silently in the catch.
-            Dim MD() As Object = _ParameterInfoCollection(1)
+            Dim ParamInfo() As Object = _ParameterInfoCollection(1)
             Dim R As IRaster
-            R = MD(3)
+            R = ParamInfo(3)
             Dim IR2 As IRaster2 = R
             ' Pixel indices are computed once from this raster and reused for every raster read
             ' later. Test values therefore match the point only when all rasters share this

@@ -122,27 +122,27 @@ Partial Public Class frmBraviTor
 
             ' Sums stay Nothing until the first numeric value, so Nothing means "no data" and is
             ' not mistaken for a zero total.
-            Dim Acum As Object = Nothing
-            Dim Rec As Object = Nothing
-            Dim Ls As Object = Nothing
-            Dim Lu As Object = Nothing
+            Dim Sum As Object = Nothing
+            Dim Count As Object = Nothing
+            Dim LastSum As Object = Nothing
+            Dim LastCount As Object = Nothing
 
             Dim NDays As Integer = DateDiff(DateInterval.Day, dtpStart.Value, dtpEnd.Value) + 1
             Do
                 ' Keep the previous step's sum and count for the fallback before clearing them for
                 ' this step.
-                Ls = Acum
-                Lu = Rec
-                Acum = Nothing
-                Rec = Nothing
+                LastSum = Sum
+                LastCount = Count
+                Sum = Nothing
+                Count = Nothing
                 If DT.Rows.Count > 0 Then
                     For ID = 0 To DT.Rows.Count - 1
                         Dim V As Object = DT.Rows(ID)("V")
                         If Not V Is Nothing Then
                             If Not IsDBNull(V) Then
                                 If IsNumeric(V) Then
-                                    Rec += 1
-                                    Acum += V
+                                    Count += 1
+                                    Sum += V
                                 End If
                             End If
                         End If
@@ -154,12 +154,12 @@ Partial Public Class frmBraviTor
                 _SqlCeParameterD.Value = DT0
                 _SqlCeParameterV.Value = Nothing
                 ' The step's own average wins; with no numeric value in the window it repeats the
-                ' previous step's average. Ls and Lu are only one step old, so a second empty step
-                ' in a row has no average and gets no row.
-                If Not Acum Is Nothing And Rec > 0 Then
-                    _SqlCeParameterV.Value = Acum / Rec
-                ElseIf Not Ls Is Nothing And Lu > 0 Then
-                    _SqlCeParameterV.Value = Ls / Lu
+                ' previous step's average. LastSum and LastCount are only one step old, so a second
+                ' empty step in a row has no average and gets no row.
+                If Not Sum Is Nothing And Count > 0 Then
+                    _SqlCeParameterV.Value = Sum / Count
+                ElseIf Not LastSum Is Nothing And LastCount > 0 Then
+                    _SqlCeParameterV.Value = LastSum / LastCount
                 End If
                 ' A step with neither its own average nor a previous one is not written. Insert
                 ' errors are ignored, so that step is simply absent.
