@@ -28,12 +28,7 @@ Partial Public Class frmBraviTor
                 _XMLHeaderFile = New System.Xml.XmlDocument
                 ' If Load throws, the Catch clears the previous model's database list and logs it.
                 _XMLHeaderFile.Load(tbxModelDir.Text & "/" & cbxModels.CheckedItems(0) & ".xml")
-                Dim _XMLHeaderNodeList As System.Xml.XmlNodeList = _XMLHeaderFile.ChildNodes
-                Dim _Node As System.Xml.XmlNode
-                Dim i As Int32
-                If _XMLHeaderNodeList.Count > 0 Then
-                    _Node = Nothing
-                    i = 0
+                If _XMLHeaderFile.ChildNodes.Count > 0 Then
                     _XMLHeaderNode = GetXMLNodeByName(_XMLHeaderFile, "model_description_file")
                     If _XMLHeaderNode Is Nothing Then
                         If cbxModels.SelectedIndex > -1 Then AddLogText("Cannot find duration_header node within the header file: " & cbxModels.CheckedItems(0) & ".xml", LogLabel.LabelError, False, False, False, False)

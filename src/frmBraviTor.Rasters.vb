@@ -337,12 +337,10 @@ Partial Public Class frmBraviTor
 
       ' Fields are not zero-padded. For example, 90061 seconds gives "1:1:1:1" and 185 seconds
       ' gives "0:0:3:5".
-      Dim b As String = "Elapsed Time [d:h:m:s] = " & elapsedTime.Days _
+      Return "Elapsed Time [d:h:m:s] = " & elapsedTime.Days _
                          & ":" & elapsedTime.Hours _
                          & ":" & elapsedTime.Minutes _
                          & ":" & elapsedTime.Seconds
-
-      Return b
 
     Catch ex As Exception
       Return ""
@@ -354,7 +352,6 @@ Partial Public Class frmBraviTor
 
   Private Function GetRaster(ByVal WS As IWorkspace, ByVal Name As String) As IRaster
     Try
-      Dim R As IRaster = Nothing
       Dim RasterWS As IRasterWorkspace2 = Nothing
       Dim RasterWSEx As IRasterWorkspaceEx = Nothing
       Dim RDS As IRasterDataset3 = Nothing
@@ -369,8 +366,7 @@ Partial Public Class frmBraviTor
         RDS = RasterWSEx.OpenRasterDataset(Name)
       End If
 
-      R = RDS.CreateDefaultRaster()
-      Return R
+      Return RDS.CreateDefaultRaster()
 
     Catch ex As Exception
       Return Nothing
@@ -386,11 +382,6 @@ Partial Public Class frmBraviTor
       Dim RasterWSEx As IRasterWorkspaceEx = Nothing
 
 
-      Dim IsError1, IsError2, IsError3 As Boolean
-      IsError1 = False
-      IsError2 = False
-      IsError3 = False
-
       ' The extension, compared case-insensitively, picks the factory: .gdb opens a file
       ' geodatabase, .mdb a personal geodatabase, and anything else a folder of raster files.
       If LocationStr.ToLower.EndsWith(".gdb") Then
@@ -400,7 +391,6 @@ Partial Public Class frmBraviTor
           RasterWSEx = WSF.OpenFromFile(LocationStr, 0)
           WS = RasterWSEx
         Catch ex1 As Exception
-          IsError1 = True
         End Try
 
       ElseIf LocationStr.ToLower.EndsWith(".mdb") Then
@@ -411,7 +401,6 @@ Partial Public Class frmBraviTor
           WS = RasterWSEx
 
         Catch ex2 As Exception
-          IsError2 = True
         End Try
 
       Else
@@ -421,7 +410,6 @@ Partial Public Class frmBraviTor
           RasterWS = WSF.OpenFromFile(LocationStr, 0)
           WS = RasterWS
         Catch ex3 As Exception
-          IsError3 = True
         End Try
 
 
@@ -446,8 +434,6 @@ Partial Public Class frmBraviTor
     Try
 
       If Not SupressMessages Then AddLogText("Deleteing tempory rasters...", LogLabel.LabelNone, False, False, False, True)
-
-      Dim GeneratedRaster As Boolean = False
 
       Dim TmpWS As IWorkspace = GetWorkSpace(_ScratchDir + "/Rasters")
       Dim RasterDatasets As IEnumDataset = TmpWS.Datasets(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTRasterDataset)
@@ -507,8 +493,6 @@ Partial Public Class frmBraviTor
   ''' </summary>
   Private Function KeepRaster(ByVal Name As String) As Boolean
     Try
-      Dim K As Boolean = False
-
       Dim Rasters As IRaster() = {_ModelValue, _DDStartDate, _DDStartDatePrev, _DDCount, _DDCountPrev, _DD, _DDSum, _DDSumPrev, _DDMean, _DDMin, _DDMinPrev, _DDMax, _DDMaxPrev, _DDSquareDiff, _DDSumSquareDiff, _DDSumSquareDiffPrev, _DDStdDev,
                                   _MCDDTmpCount, _MCDDTmpCountPrev, _MCDDCount, _MCDDCountPrev, _MCDD, _MCDDTmpStartDate, _MCDDTmpStartDatePrev, _MCDDStartDatePrev, _MCDDStartDate, _MCDDEventCount, _MCDDEventCountPrev, _MCDDTmpSum, _MCDDTmpSumPrev, _MCDDSum, _MCDDSumPrev, _MCDDMean, _MCDDTmpMin, _MCDDTmpMinPrev, _MCDDMin, _MCDDMinPrev,
                                   _MCDDTmpMax, _MCDDTmpMaxPrev, _MCDDMax, _MCDDMaxPrev, _MCDDSquareDiff, _MCDDTmpSumSquareDiff, _MCDDTmpSumSquareDiffPrev, _MCDDSumSquareDiff, _MCDDSumSquareDiffPrev, _MCDDStdDev}
@@ -543,9 +527,7 @@ Partial Public Class frmBraviTor
         End If
       Next
 
-      K = Found
-
-      Return K
+      Return Found
 
     Catch ex As Exception
       Return True

@@ -306,9 +306,7 @@ Partial Public Class frmBraviTor
             LogFileOpen()
             AddLogText("START:  " & FormatDateTime(Now, vbShortDate) & "  " & FormatDateTime(Now, vbLongTime) & vbNewLine, LogLabel.LabelNone, False, False, False, False)
 
-            Dim boolDoContinue As Boolean
-            boolDoContinue = VerifyModel(_XMLHeaderNode)
-            If boolDoContinue = True Then
+            If VerifyModel(_XMLHeaderNode) Then
                 GetExpressions()
                 SetTimeStep()
                 CreateScratchDir()
@@ -344,9 +342,7 @@ Partial Public Class frmBraviTor
             ResetClassVariables()
             DeleteScratchDir()
             AddLogText("ANALYSIS COMPLETE", LogLabel.LabelNone, False, True, False, False)
-            Dim EndDT As Date
-            EndDT = Now
-            AddLogText(GetElapsedTime(_StartDT, EndDT), LogLabel.LabelNone, False, True, False, False)
+            AddLogText(GetElapsedTime(_StartDT, Now), LogLabel.LabelNone, False, True, False, False)
 
             ' This clears the progress bar and message. btnOK and btnBrowse are re-enabled in
             ' Finally.

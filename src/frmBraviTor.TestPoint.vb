@@ -63,8 +63,7 @@ Partial Public Class frmBraviTor
 
             ' This reads band 0 at the cached column and row. An index outside the raster, or any
             ' other failure, returns Nothing through the catch below.
-            Dim Value = IR2.GetPixelValue(0, _TestR2X, _TestR2Y)
-            Return Value
+            Return IR2.GetPixelValue(0, _TestR2X, _TestR2Y)
         Catch ex As Exception
             Return Nothing
         End Try

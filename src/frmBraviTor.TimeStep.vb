@@ -69,7 +69,6 @@ Partial Public Class frmBraviTor
             AddLogText("Applying time step…", LogLabel.LabelNone, False, True, False, False)
 
             Dim n As Integer = _TimeStep - 1
-            Dim N2 As Integer = DateDiff(DateInterval.Day, dtpStart.Value, dtpEnd.Value) + 1
             Dim DT0 As DateTime = dtpStart.Value 'start date 
             ' A step spans _TimeStep days, inclusive of both ends. For example, _TimeStep 7 from 1
             ' Jan gives 1–7 Jan, then 8–14 Jan.
