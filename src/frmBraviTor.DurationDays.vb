@@ -279,7 +279,8 @@ Partial Public Class frmBraviTor
             End Try
             If ContinuousNode Is Nothing Then Exit Sub
             ' Any value other than "true" (compared trimmed and case-insensitive) disables the
-            ' value filters and product rows 1 to 5 in both grids. Row 0 always stays enabled.
+            ' value filters and the Mean to StDev product rows in both grids. Row 0 always stays
+            ' enabled.
             If Not ContinuousNode.InnerText.ToLower.Trim = "true" Then
                 gbxValueFilter.Enabled = False
                 chkEnableFilter.Enabled = False
@@ -291,16 +292,16 @@ Partial Public Class frmBraviTor
                 tbxFilter2.Enabled = False
                 radAND.Enabled = False
                 radOR.Enabled = False
-                EnableDVGRow(dgvDDProducts.Rows(3), False)
-                EnableDVGRow(dgvDDProducts.Rows(1), False)
-                EnableDVGRow(dgvDDProducts.Rows(2), False)
-                EnableDVGRow(dgvDDProducts.Rows(5), False)
-                EnableDVGRow(dgvDDProducts.Rows(4), False)
-                EnableDVGRow(dgvCMDDProducts.Rows(3), False)
-                EnableDVGRow(dgvCMDDProducts.Rows(1), False)
-                EnableDVGRow(dgvCMDDProducts.Rows(2), False)
-                EnableDVGRow(dgvCMDDProducts.Rows(5), False)
-                EnableDVGRow(dgvCMDDProducts.Rows(4), False)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Max), False)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Mean), False)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Min), False)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.StDev), False)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Sum), False)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Max), False)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Mean), False)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Min), False)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.StDev), False)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Sum), False)
             Else
                 gbxValueFilter.Enabled = True
                 chkEnableFilter.Enabled = True
@@ -312,16 +313,16 @@ Partial Public Class frmBraviTor
                 tbxFilter2.Enabled = True
                 radAND.Enabled = True
                 radOR.Enabled = True
-                EnableDVGRow(dgvDDProducts.Rows(3), True)
-                EnableDVGRow(dgvDDProducts.Rows(1), True)
-                EnableDVGRow(dgvDDProducts.Rows(2), True)
-                EnableDVGRow(dgvDDProducts.Rows(5), True)
-                EnableDVGRow(dgvDDProducts.Rows(4), True)
-                EnableDVGRow(dgvCMDDProducts.Rows(3), True)
-                EnableDVGRow(dgvCMDDProducts.Rows(1), True)
-                EnableDVGRow(dgvCMDDProducts.Rows(2), True)
-                EnableDVGRow(dgvCMDDProducts.Rows(5), True)
-                EnableDVGRow(dgvCMDDProducts.Rows(4), True)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Max), True)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Mean), True)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Min), True)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.StDev), True)
+                EnableDVGRow(dgvDDProducts.Rows(DurationProduct.Sum), True)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Max), True)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Mean), True)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Min), True)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.StDev), True)
+                EnableDVGRow(dgvCMDDProducts.Rows(DurationProduct.Sum), True)
 
             End If
         Catch ex As Exception
